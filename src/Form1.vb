@@ -133,6 +133,8 @@ Public Class Form1
         ' The reset and hiding the icon must both come before End, which ends the process
         ' immediately.
         Brightness_Reset()
+        ' The device context taken at start is given back, or the Graphics finalizer fails at End.
+        Brightness_InvisFormGfx.ReleaseHdc(Brightness_InvisFormDC)
 
         trayIcon.Visible = False
 
