@@ -156,8 +156,8 @@ Public Class Form1
     End Sub
 
     Private Sub Button99_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonB_Off.Click, ButtonB_On.Click
-        ' For example, 75 becomes 80 and 90 becomes 50.
-        If TrackBarB.Value < 80 Then
+        ' The switch point matches the buttons' (70). For example, 65 becomes 80 and 75 becomes 50.
+        If TrackBarB.Value < 70 Then
             TrackBarB.Value = 80
             ButtonB_On.Visible = True
             ButtonB_Off.Visible = False

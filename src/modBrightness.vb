@@ -70,8 +70,8 @@ Module modBrightness
     Dim success As Boolean = WMI_Display_SetBrightnessPct(Brightness_DefaultWMIvalue)
     If success Then
       Brightness_IsDimmedB = False
-      Brightness_CurrGammaPctB = 50.0
-      ' With 25 to 50 mapped onto 0 to 100, a gamma of 50 gives a true level of 100.
+      ' The tracked level is the default just restored, so a later request for another level is sent.
+      Brightness_CurrGammaPctB = Math_ScaleNumberByRanges(Brightness_DefaultWMIvalue, 0.0, wmiMaxBrightness, 25.0, 50.0)
       Brightness_CurrTruePctB = Math_ScaleNumberByRanges(Brightness_CurrGammaPctB, 25.0, 50.0, 0.0, wmiMaxBrightness)
 
     End If

@@ -234,6 +234,7 @@ Module modDisplay
       x = x - (x Mod 256)          ' Mod 256 is not neccessary, but makes it faster
       ' Values from 32768 to 65535 are wrapped so the Short keeps the bit pattern of the unsigned
       ' WORD. For example, at 50%, entry 255 is 65280, which is stored as -256.
+      If x > 65535 Then x = 65535 ' Above 50%, entries are capped at the WORD maximum.
       If x > 32767 Then
         x = x - 65536
       End If
@@ -241,6 +242,7 @@ Module modDisplay
 
       x = CInt(i * 256 * (gammaPercent / 50.0))   ' 50% for gamma = no change
       x = x - (x Mod 256)          ' Mod 256 is not neccessary, but makes it faster
+      If x > 65535 Then x = 65535
       If x > 32767 Then
         x = x - 65536
       End If
@@ -248,6 +250,7 @@ Module modDisplay
 
       x = CInt(i * 256 * (gammaPercent / 50.0))   ' 50% for gamma = no change
       x = x - (x Mod 256)          ' Mod 256 is not neccessary, but makes it faster
+      If x > 65535 Then x = 65535
       If x > 32767 Then
         x = x - 65536
       End If

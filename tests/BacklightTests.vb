@@ -21,17 +21,18 @@ Public Class BacklightTests
   End Sub
 
   <Fact>
-  Public Sub J7_QuickToggleGoesBelow80To80AndElseTo50()
+  Public Sub J7_QuickToggleGoesBelow70To80AndElseTo50()
     Dim folder As String = ShownForm1.UseTwoDisplays()
     Form1.Show()
+    ' At 75 the dim button shows, and it dims.
     Form1.TrackBarB.Value = 75
-    Form1.ButtonB_On.PerformClick()
-    Assert.Equal("80,80", Levels(folder))
-    Form1.TrackBarB.Value = 90
     Form1.ButtonB_On.PerformClick()
     Assert.Equal(50, Form1.TrackBarB.Value)
     Assert.Equal("50,50", Levels(folder))
     Assert.True(Form1.ButtonB_Off.Visible)
+    Form1.TrackBarB.Value = 65
+    Form1.ButtonB_Off.PerformClick()
+    Assert.Equal("80,80", Levels(folder))
   End Sub
 
   <Fact>

@@ -47,6 +47,9 @@ Public Class GammaTests
     Form1.TrackBarG.Value = 40
     Form1.TrackBarB.Value = 40
     Assert.True(Brightness_IsDimmedG And Brightness_IsDimmedB)
+    ' Above 75%, the Short ramp is capped at the WORD maximum instead of overflowing.
+    Assert.True(Display_SetGammaRampBrightness(Brightness_InvisFormDC, 100.0))
+    Assert.Equal(New UShort() {512, 65535, 65535, 65535}, LastRampEntries())
 
     Brightness_Reset()
 
@@ -54,6 +57,9 @@ Public Class GammaTests
     Assert.Equal("70", IO.File.ReadAllText(IO.Path.Combine(folder, "DISPLAY1")))
     Assert.Equal("70", IO.File.ReadAllText(IO.Path.Combine(folder, "DISPLAY2")))
     Assert.False(Brightness_IsDimmedG Or Brightness_IsDimmedB)
+    ' After the reset to 70, full brightness is still sent.
+    Form1.TrackBarB.Value = 100
+    Assert.Equal("100", IO.File.ReadAllText(IO.Path.Combine(folder, "DISPLAY1")))
   End Sub
 
   <Fact>
