@@ -8,15 +8,11 @@ Public Class BacklightTests
   Private Const WM_DEVICECHANGE As Integer = &H219
   Private ReadOnly Form1 As Form1 = ShownForm1.Form1
 
-  Private Shared Function Levels(folder As String) As String
-    Return File.ReadAllText(Path.Combine(folder, "DISPLAY1")) & "," & File.ReadAllText(Path.Combine(folder, "DISPLAY2"))
-  End Function
-
   <Fact>
   Public Sub J6_BacklightSliderSetsEveryDisplayAndTheTrayText()
     Dim folder As String = ShownForm1.UseTwoDisplays()
     Form1.TrackBarB.Value = 40
-    Assert.Equal("40,40", Levels(folder))
+    Assert.Equal("40,40", ShownForm1.Levels(folder))
     Assert.Equal("Gamma: 100%    Backlight: 40%", Form1.trayIcon.Text)
   End Sub
 
@@ -28,11 +24,11 @@ Public Class BacklightTests
     Form1.TrackBarB.Value = 75
     Form1.ButtonB_On.PerformClick()
     Assert.Equal(50, Form1.TrackBarB.Value)
-    Assert.Equal("50,50", Levels(folder))
+    Assert.Equal("50,50", ShownForm1.Levels(folder))
     Assert.True(Form1.ButtonB_Off.Visible)
     Form1.TrackBarB.Value = 65
     Form1.ButtonB_Off.PerformClick()
-    Assert.Equal("80,80", Levels(folder))
+    Assert.Equal("80,80", ShownForm1.Levels(folder))
   End Sub
 
   <Fact>

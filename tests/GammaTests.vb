@@ -54,12 +54,11 @@ Public Class GammaTests
     Brightness_Reset()
 
     Assert.Equal(New UShort() {256, 65280, 65280, 65280}, LastRampEntries())
-    Assert.Equal("70", IO.File.ReadAllText(IO.Path.Combine(folder, "DISPLAY1")))
-    Assert.Equal("70", IO.File.ReadAllText(IO.Path.Combine(folder, "DISPLAY2")))
+    Assert.Equal("70,70", ShownForm1.Levels(folder))
     Assert.False(Brightness_IsDimmedG Or Brightness_IsDimmedB)
     ' After the reset to 70, full brightness is still sent.
     Form1.TrackBarB.Value = 100
-    Assert.Equal("100", IO.File.ReadAllText(IO.Path.Combine(folder, "DISPLAY1")))
+    Assert.Equal("100,100", ShownForm1.Levels(folder))
   End Sub
 
   <Fact>

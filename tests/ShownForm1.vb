@@ -42,6 +42,13 @@ Public Class ShownForm1
     Return folder
   End Function
 
+  ''' <summary>
+  ''' The backlight levels of the two displays, as "DISPLAY1,DISPLAY2".
+  ''' </summary>
+  Public Shared Function Levels(folder As String) As String
+    Return File.ReadAllText(Path.Combine(folder, "DISPLAY1")) & "," & File.ReadAllText(Path.Combine(folder, "DISPLAY2"))
+  End Function
+
   Public Sub Dispose() Implements IDisposable.Dispose
     Brightness_InvisFormGfx.ReleaseHdc(Brightness_InvisFormDC)
     Form1.Dispose()
