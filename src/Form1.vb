@@ -87,10 +87,10 @@ Public Class Form1
         Brightness_CheckWMIbrightness()
     End Sub
 
-    Private Sub TrackBar1_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles TrackBarG.Scroll
+    Private Sub TrackBarG_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles TrackBarG.Scroll
     End Sub
 
-    Private Sub TrackBar1_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TrackBarG.ValueChanged
+    Private Sub TrackBarG_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TrackBarG.ValueChanged
         ' The busy flag is shared with the backlight slider, so a change to either slider that
         ' arrives while the other is being applied is dropped, not queued.
         If Brightness_IsBusy = True Then Exit Sub
@@ -141,7 +141,7 @@ Public Class Form1
         End
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonG_On.Click, ButtonG_Off.Click
+    Private Sub ButtonG_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonG_On.Click, ButtonG_Off.Click
         If TrackBarG.Value < 70 Then
             ' Assigning Value raises ValueChanged, which applies the level. Assigning the current
             ' value raises nothing.
@@ -155,7 +155,7 @@ Public Class Form1
         End If
     End Sub
 
-    Private Sub Button99_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonB_Off.Click, ButtonB_On.Click
+    Private Sub ButtonB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonB_Off.Click, ButtonB_On.Click
         ' The switch point matches the buttons' (70). For example, 65 becomes 80 and 75 becomes 50.
         If TrackBarB.Value < 70 Then
             TrackBarB.Value = 80
@@ -180,7 +180,7 @@ Public Class Form1
         Me.Activate()
     End Sub
 
-    Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonInfoG.Click
+    Private Sub ButtonInfoG_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonInfoG.Click
 
         Dim InfoMessage As String = "TrayBrightness - Written by John Doe - www.sample-author.example" & vbCrLf & vbCrLf
 
