@@ -9,7 +9,7 @@ Public Class BacklightTests
   Private ReadOnly Form1 As Form1 = ShownForm1.Form1
 
   <Fact>
-  Public Sub J6_BacklightSliderSetsEveryDisplayAndTheTrayText()
+  Public Sub BacklightSliderSetsEveryDisplayAndTheTrayText()
     Dim folder As String = ShownForm1.UseTwoDisplays()
     Form1.TrackBarB.Value = 40
     Assert.Equal("40,40", ShownForm1.Levels(folder))
@@ -17,7 +17,7 @@ Public Class BacklightTests
   End Sub
 
   <Fact>
-  Public Sub J7_QuickToggleGoesBelow70To80AndElseTo50()
+  Public Sub QuickToggleGoesBelow70To80AndElseTo50()
     Dim folder As String = ShownForm1.UseTwoDisplays()
     Form1.Show()
     ' At 75 the dim button shows, and it dims.
@@ -32,7 +32,7 @@ Public Class BacklightTests
   End Sub
 
   <Fact>
-  Public Sub J8_SliderFollowsALevelChangedElsewhere()
+  Public Sub SliderFollowsALevelChangedElsewhere()
     Dim folder As String = ShownForm1.UseTwoDisplays()
     File.WriteAllText(Path.Combine(folder, "DISPLAY1"), "55")
     Brightness_CheckWMIbrightness()
@@ -40,7 +40,7 @@ Public Class BacklightTests
   End Sub
 
   <Fact>
-  Public Sub J9_J13_ReprobeCountsTheDisplaysWithABacklight()
+  Public Sub ReprobeCountsTheDisplaysWithABacklight()
     Dim folder As String = ShownForm1.UseTwoDisplays()
     File.WriteAllText(Path.Combine(folder, "DISPLAY2"), "33")
     Brightness_WndProc(Message.Create(Form1.Handle, WM_DEVICECHANGE, IntPtr.Zero, IntPtr.Zero))

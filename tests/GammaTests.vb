@@ -11,7 +11,7 @@ Public Class GammaTests
   End Function
 
   <Fact>
-  Public Sub J1_StartProbesGammaAndBacklightAndHidesThePopup()
+  Public Sub StartProbesGammaAndBacklightAndHidesThePopup()
     Assert.True(Brightness_MethodAvailable_Gamma)
     Assert.False(Brightness_MethodAvailable_WMI)
     Assert.False(Form1.Visible)
@@ -19,7 +19,7 @@ Public Class GammaTests
   End Sub
 
   <Fact>
-  public Sub J4_GammaSliderDimsTheRampAndTrayTextAndButtonsFollow()
+  Public Sub GammaSliderDimsTheRampAndTrayTextAndButtonsFollow()
     Form1.Show()
     Form1.TrackBarG.Value = 40
     ' Slider 40 is gamma 35: each entry is i * 179.
@@ -31,7 +31,7 @@ Public Class GammaTests
   End Sub
 
   <Fact>
-  Public Sub J5_QuickToggleGoesFrom100To50AndBack()
+  Public Sub QuickToggleGoesFrom100To50AndBack()
     Form1.Show()
     Form1.ButtonG_On.PerformClick()
     Assert.Equal(50, Form1.TrackBarG.Value)
@@ -42,7 +42,7 @@ Public Class GammaTests
   End Sub
 
   <Fact>
-  Public Sub J12_ResetWritesTheNeutralRampAndPutsBackTheBacklightReadAtTheFirstInit()
+  Public Sub ResetWritesTheNeutralRampAndPutsBackTheBacklightReadAtTheFirstInit()
     Dim folder As String = ShownForm1.UseTwoDisplays()
     Form1.TrackBarG.Value = 40
     Form1.TrackBarB.Value = 40
