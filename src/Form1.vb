@@ -95,11 +95,8 @@ Public Class Form1
         ' arrives while the other is being applied is dropped, not queued.
         If Brightness_IsBusy = True Then Exit Sub
 
-        Dim i As Boolean
-
         Brightness_IsBusy = True
-        i = Brightness_SetSpecific_GAMMA(TrackBarG.Value)
-        If i = True Then
+        If Brightness_SetSpecific_GAMMA(TrackBarG.Value) Then
             If Brightness_WMInumScreens > 0 Then
                 ' NotifyIcon.Text throws if it is longer than 63 characters, so keep this text
                 ' short.
@@ -218,11 +215,8 @@ Public Class Form1
     Private Sub TrackBarB_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TrackBarB.ValueChanged
         If Brightness_IsBusy = True Then Exit Sub
 
-        Dim i As Boolean
-
         Brightness_IsBusy = True
-        i = Brightness_SetSpecific_WMI(TrackBarB.Value)
-        If i = True Then
+        If Brightness_SetSpecific_WMI(TrackBarB.Value) Then
             If Brightness_WMInumScreens > 0 Then
                 trayIcon.Text = "Gamma: " & TrackBarG.Value & "%    Backlight: " & TrackBarB.Value & "%"
             Else

@@ -48,8 +48,7 @@ Module modBrightness
   ''' </summary>
   Public Sub Brightness_CheckWMIbrightness()
     Dim newLevel As Double = WMI_Display_GetBrightnessPct("")
-    If newLevel < 0 Then
-    Else
+    If newLevel >= 0 Then
       Form1.TrackBarB.Value = CInt(newLevel)
     End If
   End Sub
@@ -143,7 +142,7 @@ Module modBrightness
   Public Function Math_ScaleNumberByRanges(inpNum As Double, inpMin As Double, _
                                             inpMax As Double, outMin As Double, outMax As Double) As Double
 
-    Dim inpRng, outRng, nInpScale, nOutScale As Double
+    Dim inpRng, outRng, nOutScale As Double
     Dim bReversed As Boolean = False
     ' A descending output range is swapped here and mirrored at the end. For example, 25 from 0 to
     ' 100 onto 100 to 0 gives 75.
@@ -156,9 +155,6 @@ Module modBrightness
 
     inpRng = inpMax - inpMin
     outRng = outMax - outMin
-
-    nInpScale = inpRng / outRng
-    Math_ScaleNumberByRanges = (inpNum / nInpScale) + outMin
 
     nOutScale = (inpNum - inpMin) / inpRng
     Math_ScaleNumberByRanges = outMin + (nOutScale * outRng)
@@ -328,8 +324,7 @@ ASFIP_Exit:
       Exit Sub
     End If
 
-    Dim intLastItemPos As Integer = -1I
-    intLastItemPos = CInt(strArray.Length - 1)
+    Dim intLastItemPos As Integer = strArray.Length - 1
 
     ReDim Preserve strArray(intLastItemPos + 1I)
 
@@ -387,14 +382,13 @@ ASFIP_Exit:
   ''' still does its normal processing.
   ''' </summary>
   Public Function Brightness_WndProc(ByRef m As Message) As Boolean
-    Dim bProcessed As Boolean = False
     Select Case m.Msg
       Case WM_POWERBROADCAST
         Brightness_InitVariables()
-      Case WM_DEVICECHANGE ' = &H219
+      Case WM_DEVICECHANGE
         Brightness_InitVariables()
     End Select
-    Return bProcessed
+    Return False
   End Function
 
 End Module

@@ -22,8 +22,8 @@ Module modDisplay
     scrPrimaryIdx = 0
     scrSecondaryIdx = -1
     Dim tIdx As Integer
-    For tIdx = 0 To My.Computer.Screen.AllScreens.Length - 1
-      If My.Computer.Screen.AllScreens(tIdx).Primary Then
+    For tIdx = 0 To Screen.AllScreens.Length - 1
+      If Screen.AllScreens(tIdx).Primary Then
         scrPrimaryIdx = tIdx
       ElseIf scrSecondaryIdx = -1 Then
         scrSecondaryIdx = tIdx
@@ -46,10 +46,9 @@ Module modDisplay
   ''' cb must hold the structure size before the call.
   ''' </summary>
   Public Function Display_GetFriendlyName(screenDeviceName As String) As String
-    Dim result As Integer
     Dim d As New DISPLAY_DEVICE()
     d.cb = Marshal.SizeOf(d)
-    result = EnumDisplayDevices(screenDeviceName, 0, d, 0)
+    EnumDisplayDevices(screenDeviceName, 0, d, 0)
     Return d.DeviceString
   End Function
 
@@ -273,7 +272,6 @@ Module modDisplay
     ' The factor is computed once and rounded by CUShort. At 50% it is 256 and entry 255 is 65280.
     ' At 25% it is 128.
     Dim MyFactor As UInt16 = CUShort(256 * (gammaPercent / 50.0))
-    x = 0
     For i = 0 To 255
       x = i * MyFactor
       ' Entries are capped at the WORD maximum when the factor exceeds 256.
@@ -294,8 +292,7 @@ Module modDisplay
   ''' Restoring writes the neutral linear ramp at 50%, not the ramp in effect at startup.
   ''' </summary>
   Public Function Display_RestoreGammaRamp(hdc As IntPtr) As Boolean
-    Dim Success As Boolean = Display_SetGammaRampBrightness(hdc, 50.0)
-    Return Success
+    Return Display_SetGammaRampBrightness(hdc, 50.0)
   End Function
 
 
