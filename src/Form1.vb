@@ -55,9 +55,8 @@ Public Class Form1
     End Sub
 
     Private Sub Form1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
-        ' ChrW(27) is Escape. KeyPreview lets the form see the key before the focused control
-        ' does.
-        If e.KeyChar = ChrW(27) Then
+        ' KeyPreview lets the form see the key before the focused control does.
+        If e.KeyChar = ChrW(Keys.Escape) Then
             Me.Hide()
         End If
     End Sub

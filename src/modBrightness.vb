@@ -70,8 +70,8 @@ Module modBrightness
     If success Then
       Brightness_IsDimmedB = False
       ' The tracked level is the default just restored, so a later request for another level is sent.
-      Brightness_CurrGammaPctB = Math_ScaleNumberByRanges(Brightness_DefaultWMIvalue, 0.0, wmiMaxBrightness, 25.0, 50.0)
-      Brightness_CurrTruePctB = Math_ScaleNumberByRanges(Brightness_CurrGammaPctB, 25.0, 50.0, 0.0, wmiMaxBrightness)
+      Brightness_CurrGammaPctB = Math_ScaleNumberByRanges(Brightness_DefaultWMIvalue, wmiMinBrightness, wmiMaxBrightness, 25.0, 50.0)
+      Brightness_CurrTruePctB = Math_ScaleNumberByRanges(Brightness_CurrGammaPctB, 25.0, 50.0, wmiMinBrightness, wmiMaxBrightness)
 
     End If
 
@@ -82,7 +82,7 @@ Module modBrightness
     If success Then
       Brightness_IsDimmedG = False
       Brightness_CurrGammaPctG = 50.0
-      Brightness_CurrTruePctG = Math_ScaleNumberByRanges(Brightness_CurrGammaPctG, 25.0, 50.0, 0.0, wmiMaxBrightness)
+      Brightness_CurrTruePctG = Math_ScaleNumberByRanges(Brightness_CurrGammaPctG, 25.0, 50.0, wmiMinBrightness, wmiMaxBrightness)
     End If
   End Sub
 
@@ -92,14 +92,14 @@ Module modBrightness
   ''' without calling WMI.
   ''' </summary>
   Public Function Brightness_SetSpecific_WMI(newGammaPct As Double) As Boolean
-    newGammaPct = Math_ScaleNumberByRanges(newGammaPct, 0.0, wmiMaxBrightness, 25.0, 50.0)
+    newGammaPct = Math_ScaleNumberByRanges(newGammaPct, wmiMinBrightness, wmiMaxBrightness, 25.0, 50.0)
     If Brightness_CurrGammaPctB = newGammaPct Then Return True
 
-    Dim newTrueLvl As Double = Math_ScaleNumberByRanges(newGammaPct, 25.0, 50.0, 0.0, wmiMaxBrightness)
+    Dim newTrueLvl As Double = Math_ScaleNumberByRanges(newGammaPct, 25.0, 50.0, wmiMinBrightness, wmiMaxBrightness)
     Dim Success As Boolean = WMI_Display_SetBrightnessPct(newTrueLvl)
     If Success Then
       Brightness_CurrGammaPctB = newGammaPct
-      Brightness_CurrTruePctB = Math_ScaleNumberByRanges(Brightness_CurrGammaPctB, 25.0, 50.0, 0.0, wmiMaxBrightness)
+      Brightness_CurrTruePctB = Math_ScaleNumberByRanges(Brightness_CurrGammaPctB, 25.0, 50.0, wmiMinBrightness, wmiMaxBrightness)
     End If
 
     ' The dimmed flag follows the requested level, whether or not the set succeeded.
@@ -118,13 +118,13 @@ Module modBrightness
   ''' gives gamma 25, which halves the neutral ramp, and 100 gives the neutral ramp.
   ''' </summary>
   Public Function Brightness_SetSpecific_GAMMA(newGammaPct As Double) As Boolean
-    newGammaPct = Math_ScaleNumberByRanges(newGammaPct, 0.0, wmiMaxBrightness, 25.0, 50.0)
+    newGammaPct = Math_ScaleNumberByRanges(newGammaPct, wmiMinBrightness, wmiMaxBrightness, 25.0, 50.0)
     If Brightness_CurrGammaPctG = newGammaPct Then Return True
     Dim Success As Boolean = Display_SetGammaRampBrightness_USHORT(Brightness_InvisFormDC, newGammaPct)
 
     If Success Then
       Brightness_CurrGammaPctG = newGammaPct
-      Brightness_CurrTruePctG = Math_ScaleNumberByRanges(Brightness_CurrGammaPctG, 25.0, 50.0, 0.0, wmiMaxBrightness)
+      Brightness_CurrTruePctG = Math_ScaleNumberByRanges(Brightness_CurrGammaPctG, 25.0, 50.0, wmiMinBrightness, wmiMaxBrightness)
     End If
     If newGammaPct < 50.0 Then
       Brightness_IsDimmedG = True
