@@ -93,9 +93,9 @@ Module modDisplay
     Dim tRampCombined(767) As Int16
     Dim i As Integer
     Dim Success As Boolean
-    Dim asClipRamp As Int32 = GetDeviceGammaRamp(hdc, tRampCombined(0))
+    Dim apiResult As Int32 = GetDeviceGammaRamp(hdc, tRampCombined(0))
     ' The read counts as a success only when the API returns exactly 1.
-    If asClipRamp = 1 Then
+    If apiResult = 1 Then
       For i = 0 To 255
         rampRed(i) = tRampCombined(i)
         rampGreen(i) = tRampCombined(i + 256)
@@ -118,8 +118,8 @@ Module modDisplay
     Dim tRampCombined(767) As UInt16
     Dim i As Integer
     Dim Success As Boolean
-    Dim asClipRamp As Int32 = GetDeviceGammaRamp_USHORT(hdc, tRampCombined(0))
-    If asClipRamp = 1 Then
+    Dim apiResult As Int32 = GetDeviceGammaRamp_USHORT(hdc, tRampCombined(0))
+    If apiResult = 1 Then
       For i = 0 To 255
         rampRed(i) = tRampCombined(i)
         rampGreen(i) = tRampCombined(i + 256)
@@ -143,7 +143,7 @@ Module modDisplay
     Dim tRampCombined(767) As Int16
     Dim i As Integer
     Dim Success As Boolean
-    Dim asClipRamp As Int32
+    Dim apiResult As Int32
 
     For i = 0 To 255
       tRampCombined(i) = rampRed(i)
@@ -151,15 +151,15 @@ Module modDisplay
       tRampCombined(i + 512) = rampBlue(i)
     Next i
 
-    asClipRamp = SetDeviceGammaRamp(hDC, tRampCombined(0))
+    apiResult = SetDeviceGammaRamp(hDC, tRampCombined(0))
 
-    If asClipRamp = 0 Then  ' sometimes it fails first time, then success second try for
+    If apiResult = 0 Then  ' sometimes it fails first time, then success second try for
       ' unknown reason. I noticed this only when changing desktop color depth.
       Application.DoEvents()
-      asClipRamp = SetDeviceGammaRamp(hDC, tRampCombined(0))
+      apiResult = SetDeviceGammaRamp(hDC, tRampCombined(0))
     End If
 
-    If asClipRamp = 1 Then
+    If apiResult = 1 Then
       Success = True
     Else
       Success = False
@@ -177,7 +177,7 @@ Module modDisplay
     Dim tRampCombined(767) As UInt16
     Dim i As Integer
     Dim Success As Boolean
-    Dim asClipRamp As Int32
+    Dim apiResult As Int32
 
     For i = 0 To 255
       tRampCombined(i) = rampRed(i)
@@ -185,15 +185,15 @@ Module modDisplay
       tRampCombined(i + 512) = rampBlue(i)
     Next i
 
-    asClipRamp = SetDeviceGammaRamp_USHORT(hDC, tRampCombined(0))
+    apiResult = SetDeviceGammaRamp_USHORT(hDC, tRampCombined(0))
 
-    If asClipRamp = 0 Then  ' sometimes it fails first time, then success second try for
+    If apiResult = 0 Then  ' sometimes it fails first time, then success second try for
       ' unknown reason. I noticed this only when changing desktop color depth.
       Application.DoEvents()
-      asClipRamp = SetDeviceGammaRamp_USHORT(hDC, tRampCombined(0))
+      apiResult = SetDeviceGammaRamp_USHORT(hDC, tRampCombined(0))
     End If
 
-    If asClipRamp = 1 Then
+    If apiResult = 1 Then
       Success = True
     Else
       Success = False
